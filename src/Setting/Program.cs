@@ -1,0 +1,17 @@
+namespace Setting
+{
+	using System;
+	using System.Windows.Forms;
+
+	static class Program
+	{
+		[STAThread]
+		static void Main()
+		{
+			Application.EnableVisualStyles();
+			// Must run before any window is created, or it throws.
+			Application.SetCompatibleTextRenderingDefault(false);
+			Application.Run( new MainForm() );
+		}
+	}
+}
