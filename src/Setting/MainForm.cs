@@ -9,7 +9,7 @@ namespace Setting
 	using System.IO;
 	using Microsoft.Win32;
 
-	partial class MainForm
+	partial class MainForm : Form
 	{
 		#region The Registry
 
