@@ -9,5 +9,7 @@ export HOME="$(mktemp -d)" MONO_IOMAP=all
 log="$HOME/tests.log"
 run() { (cd "tests/$1/bin/Debug/net48" && shift && mono xunit.console.exe "$@" || echo "$1" >> "$HOME/failed") | tee -a "$log"; }
 run Setting.Tests Setting.Tests.dll -noappdomain
+# Site reads the test assembly's App.config, which xunit gives the domain it runs the tests in.
+run App.Tests App.Tests.dll
 awk '/Total:/ { gsub(",", ""); t += $3; f += $5 + $7 } END { print t - f " passed, " f " failed" }' "$log"
 test ! -e "$HOME/failed"
