@@ -11,5 +11,7 @@ run() { (cd "tests/$1/bin/Debug/net48" && shift && mono xunit.console.exe "$@" |
 run Setting.Tests Setting.Tests.dll -noappdomain
 # Site reads the test assembly's App.config, which xunit gives the domain it runs the tests in.
 run App.Tests App.Tests.dll
+# The plug-in names its Run value after the entry assembly, which xunit's own domains lack.
+run SettingPlugin.Tests SettingPlugin.Tests.dll -noappdomain
 awk '/Total:/ { gsub(",", ""); t += $3; f += $5 + $7 } END { print t - f " passed, " f " failed" }' "$log"
 test ! -e "$HOME/failed"
