@@ -43,22 +43,6 @@ namespace Setting.Tests
 		static void Click( Form form, string name )
 		{ Find< Button >( form, name ).PerformClick(); }
 
-		// Runs the action, closing each "Localize Error" box it opens; gives the number closed.
-		static int ClosingLocalizeErrors( Action action )
-		{
-			int closed = 0;
-			System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 100 };
-			timer.Tick += delegate {
-				foreach ( Form f in Application.OpenForms.Cast< Form >().ToList() ) {
-					if ( f.Text == "Localize Error" ) { f.Close(); closed++; }
-				}
-			};
-			timer.Start();
-			try { action(); }
-			finally { timer.Stop(); timer.Dispose(); }
-			return closed;
-		}
-
 		static string LocalePath( string name )
 		{ return Localize.AppDir + "locale" + Path.DirectorySeparatorChar + name + ".tsv"; }
 
@@ -81,7 +65,7 @@ namespace Setting.Tests
 			Directory.Move( dir, dir + ".away" );
 			try {
 				MainForm form = null;
-				Assert.Equal( 1, ClosingLocalizeErrors( () => form = Open() ) );
+				Assert.Equal( 1, OpenWindows.Closing( "Localize Error", () => form = Open() ) );
 				forms.Add( form );
 				Assert.Equal( "title - setting", form.Text );
 				Assert.Equal( "font", Find< Label >( form, "lblFont" ).Text );
@@ -238,7 +222,7 @@ namespace Setting.Tests
 			File.WriteAllText( path, "first\tone\nno tab here\nlast\tthree\n" );
 			try {
 				Localize lz = null;
-				Assert.Equal( 1, ClosingLocalizeErrors( () => lz = new Localize( "broken" ) ) );
+				Assert.Equal( 1, OpenWindows.Closing( "Localize Error", () => lz = new Localize( "broken" ) ) );
 				Assert.Equal( "one", lz.GetString( "first" ) );
 				Assert.Equal( "last", lz.GetString( "last" ) );
 			}

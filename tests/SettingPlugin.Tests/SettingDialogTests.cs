@@ -89,21 +89,6 @@ namespace SettingPlugin.Tests
             Assert.True(condition());
         }
 
-        // Runs the action, closing each window with that title that it opens; gives the number closed.
-        static int Closing(string title, Action action)
-        {
-            int closed = 0;
-            System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 100 };
-            timer.Tick += delegate
-            {
-                foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f.Text == title).ToList()) { f.Close(); closed++; }
-            };
-            timer.Start();
-            try { action(); }
-            finally { timer.Stop(); timer.Dispose(); }
-            return closed;
-        }
-
         static bool CallShowEnabled(Form form)
         {
             return new[] { "lblFrequence", "numericUpDownTime", "lblUnit", "lblLastUpdate", "lblNextUpdate", "lblUpdate" }.All(n => Find<Control>(form, n).Enabled);
@@ -309,9 +294,9 @@ namespace SettingPlugin.Tests
         {
             Form form = Open();
             Find<Button>(form, "btnAutoBackupSetting").Enabled = true;
-            Assert.Equal(1, Closing("Information", () => Click(form, "btnAutoBackupSetting")));
+            Assert.Equal(1, OpenWindows.Closing("Information", () => Click(form, "btnAutoBackupSetting")));
             Find<Button>(form, "btnRssNewsSetting").Enabled = true;
-            Assert.Equal(1, Closing("Information", () => Click(form, "btnRssNewsSetting")));
+            Assert.Equal(1, OpenWindows.Closing("Information", () => Click(form, "btnRssNewsSetting")));
             Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f.Text == "Auto backup settings");
         }
 
