@@ -118,7 +118,8 @@ namespace Setting
 			TextFormatFlags flags = TextFormatFlags.NoPrefix | TextFormatFlags.TextBoxControl | TextFormatFlags.WordBreak;
 
 			// Write sample text
-			TextRenderer.DrawText( e.Graphics, txtSample.Text, font, e.ClipRectangle, SystemColors.WindowText, flags );
+			TextRenderer.DrawText( e.Graphics, txtSample.Text, font, pctPreview.ClientRectangle, SystemColors.WindowText, flags );
+			font.Dispose();
 		}
 
 		// Apply font name and font size to the registry
@@ -148,6 +149,7 @@ namespace Setting
 		private void RegisterExtension( bool reg )
 		{
 			string ext = txtExt.Text.ToLower();
+			if ( ext.Length == 0 ) { return; }
 			// E.g. "TXT" becomes ".txt".
 			if ( ext[ 0 ] != '.' ) { ext = "." + ext; }
 
@@ -161,8 +163,8 @@ namespace Setting
 					regBase = Registry.ClassesRoot.CreateSubKey( path );
 					val = (string) regBase.GetValue( "" );
 					// The previous handler is kept under "backup" so unregistering can restore it
-					// instead of deleting the key.
-					if ( val != null ) { regBase.SetValue( "backup", val ); }
+					// instead of deleting the key; this handler itself, registered before, is not.
+					if ( val != null && val != THANDLER ) { regBase.SetValue( "backup", val ); }
 					regBase.SetValue( "", THANDLER );
 				}
 				else {

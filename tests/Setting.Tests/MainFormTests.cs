@@ -1,7 +1,9 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using Microsoft.Win32;
@@ -129,6 +131,8 @@ namespace Setting.Tests
 			form.Show();
 			Find< TextBox >( form, "txtExt" ).Text = ".LLTEST";
 
+			// A second click finds this handler already there and keeps the backup as it is.
+			Click( form, "btnRegExt" );
 			Click( form, "btnRegExt" );
 			using ( RegistryKey key = Registry.ClassesRoot.OpenSubKey( HandlerKey ) ) {
 				Assert.Equal( TextHandler, key.GetValue( "" ) );
@@ -157,6 +161,37 @@ namespace Setting.Tests
 
 			Click( form, "btnUnregExt" );
 			Assert.Null( Registry.ClassesRoot.OpenSubKey( HandlerKey ) );
+
+			// An empty extension box is passed over, with no error.
+			Find< TextBox >( form, "txtExt" ).Text = "";
+			Click( form, "btnRegExt" );
+			Click( form, "btnUnregExt" );
+		}
+
+		[Fact]
+		public void A_partial_repaint_draws_the_preview_as_a_full_one_does()
+		{
+			MainForm form = Open();
+			form.Show();
+			PictureBox preview = Find< PictureBox >( form, "pctPreview" );
+			Rectangle corner = new Rectangle( 8, 8, preview.Width - 8, preview.Height - 8 );
+			Bitmap full = PaintPreview( preview, preview.ClientRectangle ), part = PaintPreview( preview, corner );
+
+			for ( int x = corner.Left; x < corner.Right; x++ )
+				for ( int y = corner.Top; y < corner.Bottom; y++ )
+					Assert.Equal( full.GetPixel( x, y ), part.GetPixel( x, y ) );
+		}
+
+		// The preview's Paint event, raised as Windows raises it for the clip rectangle, drawn into a bitmap.
+		static Bitmap PaintPreview( PictureBox preview, Rectangle clip )
+		{
+			Bitmap bitmap = new Bitmap( preview.Width, preview.Height );
+			using ( Graphics g = Graphics.FromImage( bitmap ) ) {
+				g.Clear( Color.White );
+				g.SetClip( clip );
+				typeof( Control ).GetMethod( "OnPaint", BindingFlags.NonPublic | BindingFlags.Instance ).Invoke( preview, new object[] { new PaintEventArgs( g, clip ) } );
+			}
+			return bitmap;
 		}
 
 		[Fact]
