@@ -108,6 +108,18 @@ namespace SettingPlugin.Tests
         }
 
         [Fact]
+        public void Opens_and_closes_without_a_phone_interface()
+        {
+            object function = Common2.LoadClass(Folder.DllsFolder + "Setting.dll", "SettingClass", new object[] { null, resource });
+            Common2.ndCallByName(function, "ShowSettingForm", Common2.enmCallType.Method);
+            Form form = Dialogs().Single();
+
+            Assert.False(CallShowEnabled(form));
+            form.Close();
+            Assert.True(form.IsDisposed);
+        }
+
+        [Fact]
         public void Shows_the_saved_settings()
         {
             MakePhone();

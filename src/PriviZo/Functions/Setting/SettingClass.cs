@@ -82,8 +82,8 @@ namespace PriviZo.Functions.Setting
            Setting.Show();
          }
        }
-       catch (Exception)
-       { }
+       catch (Exception ex)
+       { System.Diagnostics.Debug.WriteLine(ex.ToString()); }
      }
    }
 }

@@ -62,9 +62,9 @@ namespace PriviZo.Functions.Setting
         /// A fresh GUID per dialog instance keeps two open dialogs from sharing temp files. Both
         /// paths stay fixed for the life of the instance and are reused on every reload.
         /// </summary>
-        private string dbpathOnLocal = Folder.TempFolder.Trim(new char[] { '\\' }) + System.Guid.NewGuid().ToString() + ".dat";
+        private string dbpathOnLocal = Path.Combine(Folder.TempFolder, System.Guid.NewGuid().ToString() + ".dat");
         private string frequencepathOnPhone = "/var/mobile/Library/Preferences/CallShow_UpdateFrequence.ini";
-        private string frequencepathOnLocal = Folder.TempFolder.Trim(new char[] { '\\' }) + System.Guid.NewGuid().ToString() + ".ini";
+        private string frequencepathOnLocal = Path.Combine(Folder.TempFolder, System.Guid.NewGuid().ToString() + ".ini");
         private string lastupdatetime = string.Empty;
         #endregion
 
@@ -563,10 +563,13 @@ namespace PriviZo.Functions.Setting
             LoadSetting();
 
             // 注册连线协议
-            ndMobile.ConnectEvent -= new iPhoneConnectEventHandler(ndMobile_ConnectEvent);
-            // Removing before adding keeps one registration if this runs again. -= with a new
-            // delegate removes an equal one, and does nothing if none is attached.
-            ndMobile.ConnectEvent += new iPhoneConnectEventHandler(ndMobile_ConnectEvent);
+            if (ndMobile != null)
+            {
+                ndMobile.ConnectEvent -= new iPhoneConnectEventHandler(ndMobile_ConnectEvent);
+                // Removing before adding keeps one registration if this runs again. -= with a new
+                // delegate removes an equal one, and does nothing if none is attached.
+                ndMobile.ConnectEvent += new iPhoneConnectEventHandler(ndMobile_ConnectEvent);
+            }
         }
 
         // 重置窗体使用的控件文本，字体等
@@ -946,6 +949,7 @@ namespace PriviZo.Functions.Setting
             }
 
             object value = key.GetValue(strRunName);
+            key.Close();
             ChkAutoRun.Checked = (value == null) ? false : true;
         }
 
@@ -992,6 +996,7 @@ namespace PriviZo.Functions.Setting
                         key.DeleteValue(strRunName);
                     }
                 }
+                key.Close();
             }
             catch (Exception e)
             {
@@ -1306,7 +1311,10 @@ namespace PriviZo.Functions.Setting
         {
             // Detaching here stops the phone from calling into a closed form and from keeping it
             // referenced.
-            ndMobile.ConnectEvent -= new iPhoneConnectEventHandler(ndMobile_ConnectEvent);
+            if (ndMobile != null)
+            {
+                ndMobile.ConnectEvent -= new iPhoneConnectEventHandler(ndMobile_ConnectEvent);
+            }
         }
 
         private void SettingForm_Load(object sender, EventArgs e)
