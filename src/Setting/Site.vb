@@ -455,14 +455,16 @@ Namespace Setting
         ''' </summary>
         Public Shared ReadOnly Property MemerRequiredFieldCode() As ArrayList
             Get
-                If aMemerRequiredFieldCode Is Nothing Then
-                    aMemerRequiredFieldCode = New ArrayList()
-                    aMemerRequiredFieldCode.Add(MRF_CODE_GENDER)
-                    aMemerRequiredFieldCode.Add(MRF_CODE_EMAIL)
-                    aMemerRequiredFieldCode.Add(MRF_CODE_DOB)
-                    aMemerRequiredFieldCode.Add(MRF_CODE_TELEPHONE)
-                    aMemerRequiredFieldCode.Add(MRF_CODE_OCCUPATION)
-                End If
+                SyncLock GetType(Site)
+                    If aMemerRequiredFieldCode Is Nothing Then
+                        aMemerRequiredFieldCode = New ArrayList()
+                        aMemerRequiredFieldCode.Add(MRF_CODE_GENDER)
+                        aMemerRequiredFieldCode.Add(MRF_CODE_EMAIL)
+                        aMemerRequiredFieldCode.Add(MRF_CODE_DOB)
+                        aMemerRequiredFieldCode.Add(MRF_CODE_TELEPHONE)
+                        aMemerRequiredFieldCode.Add(MRF_CODE_OCCUPATION)
+                    End If
+                End SyncLock
                 Return aMemerRequiredFieldCode
             End Get
         End Property

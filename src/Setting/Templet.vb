@@ -10,6 +10,6 @@ Public Class Templet
     ''' <summary>
     ''' The lazy content match ends each tag at its first closing brace.
     ''' </summary>
-    Public Const TagStrRegEx As String = "(?<TagStart>(?:{TOT(((&nbsp;)|\s)+?)name=\^)(?<TagCode>(\w+?))(?:\^))(?<TagInStr>(.|\s)*?)(?<TagEnd>(?:}))"
+    Public Const TagStrRegEx As String = "(?<TagStart>(?:{TOT(((&nbsp;)|\s)+?)name=\^)(?<TagCode>(\w+?))(?:\^))(?<TagInStr>(.|\n)*?)(?<TagEnd>(?:}))"
 End Class
 End Namespace

@@ -56,6 +56,8 @@ Public Class PatternTests
         Dim oMatches As MatchCollection = Regex.Matches("<p>{TOT&nbsp;name=^News^ count=^5^}</p>{TOT name=^Menu^}", Templet.TagStrRegEx)
         Assert.Equal(New String() {"News", "Menu"}, oMatches.Cast(Of Match)().Select(Function(m) m.Groups("TagCode").Value).ToArray())
         Assert.Equal(New String() {"count=5"}, Params(Templet.TagStrParamRegEx, oMatches(0).Groups("TagInStr").Value, "ParamName", "ParamValue"))
+        ' A tag that never closes is no tag, however many spaces follow it.
+        Assert.False(Regex.Match("{TOT name=^News^" & New String(" "c, 40), Templet.TagStrRegEx, RegexOptions.None, TimeSpan.FromSeconds(5)).Success)
     End Sub
 
     <Fact>
