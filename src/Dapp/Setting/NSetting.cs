@@ -91,13 +91,13 @@ namespace Dapp.Setting
                                     }
                                     if ((child as CheckBox).IsChecked == true)
                                     {
-                                        // The lowercase text "true" or "false" is stored here,
-                                        // while SyncToUI checks a box only for "Yes".
-                                        this.sd[(child as Control).Name] = "true";
+                                        // "Yes" or "No" is stored, since SyncToUI checks a box
+                                        // only for "Yes".
+                                        this.sd[(child as Control).Name] = "Yes";
                                     }
                                     else
                                     {
-                                        this.sd[(child as Control).Name] = "false";
+                                        this.sd[(child as Control).Name] = "No";
                                     }
                                 }
                                 break;
@@ -109,11 +109,11 @@ namespace Dapp.Setting
                                     }
                                     if ((child as RadioButton).IsChecked == true)
                                     {
-                                        this.sd[(child as Control).Name] = "true";
+                                        this.sd[(child as Control).Name] = "Yes";
                                     }
                                     else
                                     {
-                                        this.sd[(child as Control).Name] = "false";
+                                        this.sd[(child as Control).Name] = "No";
                                     }
                                 }
                                 break;
@@ -140,7 +140,10 @@ namespace Dapp.Setting
                             case "GroupBox":
                                 {
                                     // The Content is searched only when it is a Panel.
-                                    SyncFromUI((child as GroupBox).Content as Panel);// 以上次Panel
+                                    if ((child as GroupBox).Content is Panel)
+                                    {
+                                        SyncFromUI((child as GroupBox).Content as Panel);// 以上次Panel
+                                    }
 
                                     string key = (child as Control).Name;
                                     string value = (child as GroupBox).Header.ToString();
@@ -199,7 +202,8 @@ namespace Dapp.Setting
             try
             {
                 // This flag is true when the main file loaded. The backup file is read only when
-                // the main file fails to load.
+                // the main file fails to load, or when it holds only its empty root, as a save that
+                // stopped before its items were written leaves it, and a backup exists.
                 bool load_bkpfile = false;
                 XmlDocument doc = null;
 
@@ -210,7 +214,7 @@ namespace Dapp.Setting
                     // while loading.
                     doc.XmlResolver = null;
                     doc.Load(this.configFile);
-                    load_bkpfile = true;
+                    load_bkpfile = doc.DocumentElement.HasChildNodes || !File.Exists(this.configFile + this.bkpSuffix);
                 }
                 catch (Exception e)
                 {
@@ -378,7 +382,10 @@ namespace Dapp.Setting
                                         (child as GroupBox).Header = this.sd[(child as Control).Name].ToString();
                                     }
 
-                                    SyncToUI((child as GroupBox).Content as Panel);// 以上次Panel
+                                    if ((child as GroupBox).Content is Panel)
+                                    {
+                                        SyncToUI((child as GroupBox).Content as Panel);// 以上次Panel
+                                    }
 
                                 }
                                 break;
@@ -525,8 +532,8 @@ namespace Dapp.Setting
             XmlNode _root = _xml.CreateNode(XmlNodeType.Element, this.configParentNodeName, "");
             _xml.AppendChild(_root);
 
-            // The main file is moved to the backup name only when no backup exists. When a backup
-            // already exists, it is deleted and the main file is overwritten in place.
+            // An older backup is deleted, and the main file is then moved to the backup name, so the
+            // backup always holds the last saved settings.
             string _bkpfile = this.configFile + this.bkpSuffix;
             if (File.Exists(_bkpfile))
             {
@@ -539,16 +546,13 @@ namespace Dapp.Setting
                     logger.error("Failed to delete the backup XML File" + e.Message);
                 }
             }
-            else
+            try
             {
-                try
-                {
-                    File.Move(this.configFile, _bkpfile);
-                }
-                catch (Exception e)
-                {
-                    logger.error("Failed to back up the XML File" + e.Message);
-                }
+                File.Move(this.configFile, _bkpfile);
+            }
+            catch (Exception e)
+            {
+                logger.error("Failed to back up the XML File" + e.Message);
             }
             // A failed delete or move is only logged, and this save still replaces the main file.
             _xml.Save(this.configFile);
