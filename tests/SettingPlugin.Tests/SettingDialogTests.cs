@@ -64,14 +64,14 @@ namespace SettingPlugin.Tests
             }
         }
 
-        object Function()
+        object Function(bool withPhone = true)
         {
-            return Common2.LoadClass(Folder.DllsFolder + "Setting.dll", "SettingClass", new object[] { phone, resource });
+            return Common2.LoadClass(Folder.DllsFolder + "Setting.dll", "SettingClass", new object[] { withPhone ? phone : null, resource });
         }
 
-        Form Open()
+        Form Open(bool withPhone = true)
         {
-            Common2.ndCallByName(Function(), "ShowSettingForm", Common2.enmCallType.Method);
+            Common2.ndCallByName(Function(withPhone), "ShowSettingForm", Common2.enmCallType.Method);
             return Dialogs().Single();
         }
 
@@ -110,9 +110,7 @@ namespace SettingPlugin.Tests
         [Fact]
         public void Opens_and_closes_without_a_phone_interface()
         {
-            object function = Common2.LoadClass(Folder.DllsFolder + "Setting.dll", "SettingClass", new object[] { null, resource });
-            Common2.ndCallByName(function, "ShowSettingForm", Common2.enmCallType.Method);
-            Form form = Dialogs().Single();
+            Form form = Open(withPhone: false);
 
             Assert.False(CallShowEnabled(form));
             form.Close();
