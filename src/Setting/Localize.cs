@@ -34,12 +34,14 @@ namespace Setting
 					case 'n':
 						sb.Append( Environment.NewLine );
 						break;
+					case 't':
+						sb.Append( '\t' );
+						break;
 					case '\\':
 						sb.Append( '\\' );
 						break;
 					default:
-						if ( c == 't' ) { sb.Append( '\t' ); }
-						else { sb.Append( c ); }
+						sb.Append( c );
 						break;
 					}
 					escape = false;

@@ -27,7 +27,7 @@ namespace Setting
 		{
 			InitializeComponent();
 
-			// Set applacation icon
+			// Set application icon
 			Icon = Properties.Resources.icon;
 
 			// Construct UI
