@@ -54,7 +54,7 @@ namespace PriviZo.Functions.Setting
 
      public bool CheckSettingFormExist()
      {
-       bool but = false;
+       bool found = false;
        // Brings only the first open settings window to the front and returns true; returns false
        // when none is open.
        foreach (Form f in Application.OpenForms)
@@ -65,11 +65,11 @@ namespace PriviZo.Functions.Setting
          if (f.GetType().FullName == "PriviZo.Functions.Setting.SettingForm")
          {
            f.Activate();
-           but = true;
+           found = true;
            break;
          }
        }
-       return but;
+       return found;
      }
 
      public void ShowSettingForm()

@@ -800,7 +800,6 @@ namespace PriviZo.Functions.Setting
             {
                 // 软件部分
                 CheckAutoRunStatus();
-                strMsg = "";
                 strMsg = IniClass.GetIniSectionKey("SMS", "AlwaysShowSMS", Folder.ConfigIniFile);
                 if(string.IsNullOrEmpty(strMsg) == false)
                 {
@@ -822,7 +821,6 @@ namespace PriviZo.Functions.Setting
                 if (mStrSerial != "")
                 {
                     // 连接备份恢复
-                    strMsg = "";
                     strMsg = IniClass.GetIniSectionKey(mStrSerial, "AutoBackupTip", Folder.BackupFolder + "BackupSettingConfig.ini").Trim();
                     if (string.IsNullOrEmpty(strMsg) == false)
                     {
@@ -843,7 +841,6 @@ namespace PriviZo.Functions.Setting
                     }
 
                     // 来电自动备份提示
-                    strMsg = "";
                     strMsg = IniClass.GetIniSectionKey(mStrSerial, "RingTip", Folder.BackupFolder + "BackupSettingConfig.ini").Trim();
                     if (string.IsNullOrEmpty(strMsg) == false)
                     {
@@ -875,7 +872,6 @@ namespace PriviZo.Functions.Setting
                 }
 
                 // 退出选项部分
-                strMsg = "";
                 strMsg = IniClass.GetIniSectionKey("Options", "ExitInfo", Folder.AppFolder + "Settings.ini").Trim().ToLower();
                 if (string.IsNullOrEmpty(strMsg) == false)
                 {
@@ -898,7 +894,6 @@ namespace PriviZo.Functions.Setting
                 SetRadioButtonStatus(chkExit.Checked);
 
                 // 退出选项部分
-                strMsg = "";
                 strMsg = IniClass.GetIniSectionKey("Options", "ExitSytle", Folder.AppFolder + "Settings.ini").Trim();
                 if (string.IsNullOrEmpty(strMsg) == false)
                 {
@@ -950,7 +945,7 @@ namespace PriviZo.Functions.Setting
 
             object value = key.GetValue(strRunName);
             key.Close();
-            ChkAutoRun.Checked = (value == null) ? false : true;
+            ChkAutoRun.Checked = value != null;
         }
 
         // 设置换钮可用状态
@@ -1188,18 +1183,18 @@ namespace PriviZo.Functions.Setting
         {
             // This is the output buffer the native call writes into, with room for 1024
             // characters.
-            StringBuilder strDecryptString = new StringBuilder(1024);
+            StringBuilder strEncryptString = new StringBuilder(1024);
 
             try
             {
                 // The native return code is not checked. Only a thrown exception, such as a
                 // missing DLL or entry point, yields "".
-                InfoEncrypt(encryptString, strDecryptString, false);
+                InfoEncrypt(encryptString, strEncryptString, false);
             }
             catch (Exception)
             { return ""; }
 
-            return strDecryptString.ToString();
+            return strEncryptString.ToString();
         }
 
         // 解密
@@ -1353,7 +1348,7 @@ namespace PriviZo.Functions.Setting
             updateDialog.ShowInTaskbar = false;
             updateDialog.Show();
 
-            bool result = updateDialog.UpdateNow();
+            updateDialog.UpdateNow();
         }
     }
 }
