@@ -23,13 +23,13 @@ namespace Dapp.Setting
         /// 更新设置数据
         /// </summary>
         /// <param name="name">配置项</param>
-        /// <param name="key">配置值</param>
+        /// <param name="value">配置值</param>
         /// <returns>返回码</returns>
-        public int ModifySDContent(string name, string key)
+        public int ModifySDContent(string name, string value)
         {
             // This adds the name or overwrites its value, and it always returns 0. The change
             // reaches the file only on the next Save.
-            this.sd[name] = key;
+            this.sd[name] = value;
 
             return 0;
         }
@@ -201,10 +201,10 @@ namespace Dapp.Setting
             RCode rc = ECode.SUCCESS;
             try
             {
-                // This flag is true when the main file loaded. The backup file is read only when
-                // the main file fails to load, or when it holds only its empty root, as a save that
-                // stopped before its items were written leaves it, and a backup exists.
-                bool load_bkpfile = false;
+                // The backup file is read only when the main file fails to load, or when it holds
+                // only its empty root, as a save that stopped before its items were written leaves
+                // it, and a backup exists.
+                bool mainfile_loaded = false;
                 XmlDocument doc = null;
 
                 try
@@ -214,14 +214,14 @@ namespace Dapp.Setting
                     // while loading.
                     doc.XmlResolver = null;
                     doc.Load(this.configFile);
-                    load_bkpfile = doc.DocumentElement.HasChildNodes || !File.Exists(this.configFile + this.bkpSuffix);
+                    mainfile_loaded = doc.DocumentElement.HasChildNodes || !File.Exists(this.configFile + this.bkpSuffix);
                 }
                 catch (Exception e)
                 {
                     this.logger.error("Load config file(" + this.configFile + ") failed, continue to load backup file " + e.Message);
                 }
 
-                if (!load_bkpfile)
+                if (!mainfile_loaded)
                 {
                     try
                     {
@@ -371,8 +371,7 @@ namespace Dapp.Setting
                                         continue;
                                     }
 
-                                    var nSelectedIndex = int.Parse(this.sd[(child as Control).Name].ToString());
-                                    (child as ComboBox).SelectedIndex = nSelectedIndex;
+                                    (child as ComboBox).SelectedIndex = int.Parse(this.sd[(child as Control).Name].ToString());
                                 }
                                 break;
                             case "GroupBox":
